@@ -1,0 +1,196 @@
+Imports uCalcNET
+''' <summary>
+''' Demo window that registers custom uCalc functions, operators and syntax at load, then evaluates,
+''' defines, plots, times a summation and toggles FPU exception masks.
+''' </summary>
+Public Class Form1
+
+    ' The graph tag is initialized to nothing, but is set to a
+    ' Graphics object with the picturebox's CreateGraphics function.
+    Public g As Graphics
+
+    ' myPen is used for drawing graphs.
+    Public myPen As New Pen(Color.Black)
+    ' Two private variables are needed for graphing.
+    ' a and b are used to store the prior x and y coordinates
+    ' during a plot.
+    Private a As Integer
+    Private b As Integer
+
+    ' The CartesianLineTo function is passed real world x,y
+    ' coordinates and then draws a line from where ever the
+    ' point was last to at this x,y point.
+    Private Sub CartesianLineTo(ByVal x As Double, ByVal y As Double)
+        ' Every plot starts at exactly x = -10, and -10 plus steps of 0.125 is exact in binary, so
+        ' this equality reliably resets the stored prior point at the start of each plot.
+        If x = -10 Then
+            a = 0
+            b = 0
+        End If
+        ' Maps x from -10..10 onto 0..Width. With Width 199, x = 0 gives CInt(99.5) = 100, because
+        ' CInt rounds halves to even.
+        Dim i As Integer = CInt(PictureBox1.Size.Width * (x + 10) / 20)
+        ' Maps y from 2 (top) down to -2 (bottom). With Height 102, y = 0 gives 51, and values
+        ' outside that range fall outside the box.
+        Dim j As Integer = CInt(PictureBox1.Size.Height * (2 - y) / 4)
+        g.DrawLine(myPen, a, b, i, j)
+        a = i
+        b = j
+    End Sub
+
+    Private Sub btnEval_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEval.Click
+        txtResult.Text = uc.EvalStr(cmbExpression.Text)
+    End Sub
+
+    Private Sub btnDefine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefine.Click
+        uc.Define(cmbDefine.Text)
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        ' Get a Graphics type to plot to the picturebox.
+        g = PictureBox1.CreateGraphics
+
+        ' Reflect the uCalc library default FPU exception mask in the chkFPU checkbox list.
+        chkFPU.SetItemCheckState(3, CheckState.Checked)
+        chkFPU.SetItemCheckState(4, CheckState.Checked)
+
+        ' Add a custom error handler.
+        uc.AddErrorHandler(uc.PinAddr(AddressOf MyErrorHandler), 0)
+
+        ' Set the output of a normal call to eval or any evaluation functions to be formatted by MyNumericFormat
+        ' for the Double type.
+        uc.SetOutput(uc.PinAddr(AddressOf MyNumericFormat), "Double")
+
+        ' Add a custom function. The DefineFunction call takes the function name
+        ' (including the prototype, here with two parameters having names Length and Width), and the address of the
+        ' function to call for implementation.
+        uc.DefineFunction("MyArea(Length, Width)", uc.PinAddr(AddressOf MyArea))
+
+        ' This is a useful string function, which takes on two named parameters Text of type string and Count of unspecified
+        ' type. Notice that the function's return type is expected to be a string.
+        uc.DefineFunction("MyLeft(Text As String, Count) As String", uc.PinAddr(AddressOf MyLeft))
+
+        ' This function lets us define a custom equivalent to MsgBox, allowing different default values if we wanted.
+        ' Notice that here we're using named parameters and default values for Buttons and Title.
+        uc.DefineFunction("MyMsgBox(Prompt As String, Buttons = 0, Title As String = 'uCalc')", uc.PinAddr(AddressOf MyMsgBox))
+
+        ' Declare a syntax that links MsgBox to MyMsgBox, so that MsgBox is now equivalent to MyMsgBox.
+        uc.DefineSyntax("MsgBox ::= MyMsgBox")
+
+
+        ' The MyAverage function doesn't have any named parameters, but has the ellipsis ... after a name, which
+        ' lets it take any number of arguments.
+        uc.DefineFunction("MyAverage(x ...)", uc.PinAddr(AddressOf MyAverage))
+
+
+        ' MyIIf is an alternative form of IIf, where TruePart and FalsePart are passed ByExpr, so that only the
+        ' chosen part is evaluated.
+        uc.DefineFunction("MyIIf(cond, ByExpr TruePart, ByExpr FalsePart)", uc.PinAddr(AddressOf MyIIF_Numeric))
+
+        ' A second definition of MyIIf, handled by MyIIF_String, takes TruePart and FalsePart as Strings instead.
+        uc.DefineFunction("MyIIf(cond, ByExpr TruePart As String, ByExpr FalsePart As String) As String", uc.PinAddr(AddressOf MyIIF_String))
+
+        ' Here we are defining a new operator to allow us to repeat a string, just using * any number of times, surrounded
+        ' by the desired string. Here we define the string and number, and then reference an existing * operator with handle
+        ' uc.HandleOf("*") to use the existing precedence of the * operator in our definition. 
+        uc.DefineOperator("{MyString As String} * {Number} As String", New uCalc.Item(uc.HandleOf("*",, False)).Precedence(), GroupingEnum.GroupLeftToRight, uc.PinAddr(AddressOf StringRepeat))
+
+        ' Here we define our Sum_ function, with an underscore so that we can define a syntax declaration for it.
+        uc.DefineFunction("Sum_(ByExpr Expr, Start, Finish, Step, ByHandle Var)", uc.PinAddr(AddressOf ucSum))
+        ' Step and Var are optional, so Sum(2*x + 5, 1, 10) expands to Local(x, Sum_(2*x + 5, 1,
+        ' 10, 1, x)).
+        uc.DefineSyntax("Sum({Expr}, {Start}, {Finish} [, {Step=1} [, {Var=x}]])::= Local({Var}, Sum_({Expr}, {Start}, {Finish}, {Step}, {Var}))")
+
+        ' This Solve function takes on an expression to solve for x between -100000000 and 100000000
+        ' by default, and also takes on a hidden variable having default value x. Hidden variables allow you to specify
+        ' a variable in which to solve for.
+        uc.DefineFunction("Solve_(ByExpr Expr, a, b, ByHandle Var)", uc.PinAddr(AddressOf ucSolve))
+        ' Solve(x^2 + 1 = 26) first becomes Solve(x^2 + 1-(26)) through the equality rule, then
+        ' Solve_ with the bounds -100000000 and 100000000 and Var x.
+        uc.DefineSyntax("Solve({Expr} [, {a=-100000000} [, {b=100000000} [, {Var=x}]]]) ::= Local({Var}, Solve_({Expr}, {a}, {b}, {Var}))")
+
+        ' With the above defined, we can declare the recursive equality pattern for Solve, allowing us to type expressions
+        ' like solve(x^2=1) as a shortcut for solve(x^2 - (1)).
+        uc.DefineSyntax("Solve({Left} = {Right} [, {etc}]) ::= Solve({Left}-({Right}) {etc: , {etc}})")
+
+
+    End Sub
+
+    Private Sub btnPlot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlot.Click
+
+        ' Declare, initialize a variable for plotting.
+        Dim v As uCalc.Item = uc.DefineVariable("x")
+
+        ' Parse a string expression for plotting type having one variable.
+        Dim p As uCalc.ParsedExpr = uc.Parse(txtPlot.Text, "")
+
+        ' Clear the graph to do a fresh plot of the function on the screen.
+        g.Clear(System.Drawing.SystemColors.Control)
+
+        ' Plot the variable from -10 to 10, incrementing it by .125
+
+        Dim i As Double
+        i = -10
+        ' The body runs at least once. Steps of 0.125 from -10 through 10 give 161 points.
+        Do
+            v.SetVariableValue(i)
+            Call CartesianLineTo(i, p.Evaluate)
+            i = i + 0.125
+        Loop While i <= 10
+
+        ' The expression and variable are created on every click, so they are released here.
+        p.Release()
+        v.Release()
+
+    End Sub
+
+    Private Sub btnSummation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSummation.Click
+
+        Dim i As [Double]
+        Dim value As [Double]
+
+        Dim t1 As [Double] = DateAndTime.Timer
+        Dim t2 As [Double] = DateAndTime.Timer
+
+        Dim v As uCalc.Item = uc.DefineVariable("x")
+        Dim p As uCalc.ParsedExpr = uc.Parse(txtSumExpression.Text, "")
+
+        ' CInt rounds non-integer text, for example 2.5 becomes 2. If the result is below 1, the
+        ' loop does not run and the sum stays 0.
+        Dim max As Double = CInt(txtSumMax.Text)
+
+        For i = 1 To max Step 1
+            v.SetVariableValue(i)
+            value += p.Evaluate
+        Next
+
+        ' t2 is reused here to hold the elapsed seconds.
+        t2 = DateAndTime.Timer - t1
+
+        txtSumResult.Text = value.ToString
+        lblElapsed.Text = "Elapsed Time: " + Format(t2, "0.00") + " seconds"
+
+        p.Release()
+        v.Release()
+
+    End Sub
+
+
+    Private Sub chkFPU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkFPU.SelectedIndexChanged
+        ' Toggle the FPU exception mask that matches the selected item in the check list.
+        Select Case chkFPU.SelectedIndex
+            ' These indices follow the item order set on chkFPU in the designer.
+            Case 0
+                uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Invalid)
+            Case 1
+                uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.DivisionByZero)
+            Case 2
+                uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Overflow)
+            Case 3
+                uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Underflow)
+            Case 4
+                uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Inexact)
+        End Select
+    End Sub
+End Class
