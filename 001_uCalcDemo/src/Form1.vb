@@ -193,4 +193,111 @@ Public Class Form1
                 uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Inexact)
         End Select
     End Sub
+
+    ' Shows the error that stopped an evaluation; the evaluation then ends and EvalStr returns the message.
+    Private Sub MyErrorHandler(ByVal Expr As IntPtr)
+        MsgBox("Error: " + uc.ErrorMessage(uc.ErrorNumber) + vbCrLf + "Symbol: " + uc.ErrorSymbol + vbCrLf + "Expression: " + uc.ErrorExpression, MsgBoxStyle.Exclamation, "uCalc Error")
+    End Sub
+
+    ' Formats each Double result with the format chosen in cmbNumericFormat.
+    Private Sub MyNumericFormat(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        cb.ReturnStr(Format(cb.Arg(1), cmbNumericFormat.Text))
+    End Sub
+
+    Private Sub MyArea(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        If cb.Arg(1) < 0 Or cb.Arg(2) < 0 Then
+            cb.ErrorRaiseMessage("MyArea: Length and Width can't be negative")
+        Else
+            cb.ReturnDbl(cb.Arg(1) * cb.Arg(2))
+        End If
+    End Sub
+
+    Private Sub MyLeft(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        cb.ReturnStr(Strings.Left(cb.ArgStr(1), CInt(cb.Arg(2))))
+    End Sub
+
+    ' Returns the number of the button pressed.
+    Private Sub MyMsgBox(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        cb.ReturnDbl(MsgBox(cb.ArgStr(1), CType(cb.Arg(2), MsgBoxStyle), cb.ArgStr(3)))
+    End Sub
+
+    Private Sub MyAverage(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        Dim Total As Double = 0
+        For i As Integer = 1 To cb.ArgCount
+            Total += cb.Arg(i)
+        Next
+        cb.ReturnDbl(Total / cb.ArgCount)
+    End Sub
+
+    ' Only the part that the condition chooses is evaluated.
+    Private Sub MyIIF_Numeric(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        If cb.Arg(1) <> 0 Then cb.ReturnDbl(cb.ArgExpr(2).Evaluate) Else cb.ReturnDbl(cb.ArgExpr(3).Evaluate)
+    End Sub
+
+    Private Sub MyIIF_String(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        If cb.Arg(1) <> 0 Then cb.ReturnStr(cb.ArgExpr(2).EvaluateStr) Else cb.ReturnStr(cb.ArgExpr(3).EvaluateStr)
+    End Sub
+
+    Private Sub StringRepeat(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        Dim Result As String = ""
+        For i As Integer = 1 To CInt(cb.Arg(2))
+            Result += cb.ArgStr(1)
+        Next
+        cb.ReturnStr(Result)
+    End Sub
+
+    ' Sum_(ByExpr Expr, Start, Finish, Step, ByHandle Var): sets Var to each value from Start to
+    ' Finish by Step and adds up Expr.
+    Private Sub ucSum(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        Dim SumExpr As uCalc.ParsedExpr = cb.ArgExpr(1)
+        Dim Var As uCalc.Item = cb.ArgObj(5)
+        Dim Total As Double = 0
+        For x As Double = cb.Arg(2) To cb.Arg(3) Step cb.Arg(4)
+            Var.SetVariableValue(x)
+            Total += SumExpr.Evaluate
+        Next
+        cb.ReturnDbl(Total)
+    End Sub
+
+    ' Solve_(ByExpr Expr, a, b, ByHandle Var): looks for a sign change of Expr between neighbouring
+    ' points of a, 0, b and the powers of ten between a and b, in ascending order, then narrows it
+    ' down by bisection.
+    Private Sub ucSolve(ByVal Expr As IntPtr)
+        Dim cb As New uCalc.Callback(Expr)
+        Dim SolveExpr As uCalc.ParsedExpr = cb.ArgExpr(1)
+        Dim Var As uCalc.Item = cb.ArgObj(4)
+        Dim a As Double = cb.Arg(2), b As Double = cb.Arg(3)
+        Dim Fx As Func(Of Double, Double) = Function(x As Double)
+                                                Var.SetVariableValue(x)
+                                                Return SolveExpr.Evaluate
+                                            End Function
+        Dim Points As New List(Of Double) From {a, 0, b}
+        For k As Integer = -6 To 300
+            Points.Add(10 ^ k)
+            Points.Add(-(10 ^ k))
+        Next
+        Points = Points.Where(Function(p) p >= a AndAlso p <= b).Distinct().OrderBy(Function(p) p).ToList()
+        For i As Integer = 1 To Points.Count - 1
+            Dim Lo As Double = Points(i - 1), Hi As Double = Points(i)
+            If Math.Sign(Fx(Lo)) * Math.Sign(Fx(Hi)) <= 0 Then
+                For n As Integer = 1 To 200
+                    Dim Middle As Double = (Lo + Hi) / 2
+                    If Fx(Middle) = 0 Then Lo = Middle : Hi = Middle : Exit For
+                    If Math.Sign(Fx(Lo)) * Math.Sign(Fx(Middle)) < 0 Then Hi = Middle Else Lo = Middle
+                Next
+                cb.ReturnDbl((Lo + Hi) / 2)
+                Exit Sub
+            End If
+        Next
+        cb.ErrorRaiseMessage("Solve: no solution found between " & a & " and " & b)
+    End Sub
 End Class
