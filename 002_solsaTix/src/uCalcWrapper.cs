@@ -1,4 +1,5 @@
 using System;
+using solsaTix;
 using System.Runtime.InteropServices;
 
 public enum ErrorHandlerResponseEnum
