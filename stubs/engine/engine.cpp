@@ -288,7 +288,7 @@ std::string expand(Calc* c, std::string s) {
 // ---- parser ----
 Type typeOf(const std::string& name, bool* isLong = nullptr) {
   std::string t = lower(name);
-  if (isLong) *isLong = t == "long" || t == "integer" || t == "int32" || t == "int64";
+  if (isLong) *isLong = t == "long";
   return t == "string" ? STR : t == "any" ? ANY : NUM;
 }
 
@@ -433,7 +433,7 @@ struct Parser {
     expect("(");
     if (!accept(")")) for (;;) {
       Param p;
-      for (;;) { if (accept("ByExpr")) p.byExpr = true; else if (accept("ByHandle")) p.byHandle = true; else if (!accept("ByVal") && !accept("ByRef")) break; }
+      for (;;) { if (accept("ByExpr")) p.byExpr = true; else if (accept("ByHandle")) p.byHandle = true; else break; }
       p.name = ident();
       while (accept(".")) f->variadic = true;
       if (accept("As")) p.type = typeOf(ident());
@@ -688,7 +688,7 @@ const char* EvalStr(void* h, const char* text) {
   std::string r = guarded(c, text, std::string(), [&] {
     Value v = run(c, text);
     if (v.str || !c->output) return str(v);
-    Value arg = v; std::vector<Value> a{arg};
+    std::vector<Value> a{v};
     Ctx x{c, nullptr, &a, strV(fmtNum(v.d)), {}};
     c->output(&x);
     return str(x.result);
