@@ -288,11 +288,15 @@ Public Class Form1
         Points = Points.Where(Function(p) p >= a AndAlso p <= b).Distinct().OrderBy(Function(p) p).ToList()
         For i As Integer = 1 To Points.Count - 1
             Dim Lo As Double = Points(i - 1), Hi As Double = Points(i)
-            If Math.Sign(Fx(Lo)) * Math.Sign(Fx(Hi)) <= 0 Then
+            Dim FLo As Double = Fx(Lo), FHi As Double = Fx(Hi)
+            If FLo = 0 OrElse FHi = 0 OrElse (FLo < 0) <> (FHi < 0) Then
+                ' Halves the bracket, keeping the root or the sign change inside it.
                 For n As Integer = 1 To 200
+                    If FLo = 0 Then Hi = Lo : Exit For
+                    If FHi = 0 Then Lo = Hi : Exit For
                     Dim Middle As Double = (Lo + Hi) / 2
-                    If Fx(Middle) = 0 Then Lo = Middle : Hi = Middle : Exit For
-                    If Math.Sign(Fx(Lo)) * Math.Sign(Fx(Middle)) < 0 Then Hi = Middle Else Lo = Middle
+                    Dim FMiddle As Double = Fx(Middle)
+                    If FMiddle = 0 OrElse (FLo < 0) <> (FMiddle < 0) Then Hi = Middle : FHi = FMiddle Else Lo = Middle : FLo = FMiddle
                 Next
                 cb.ReturnDbl((Lo + Hi) / 2)
                 Exit Sub

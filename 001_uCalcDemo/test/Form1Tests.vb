@@ -37,9 +37,11 @@ Public Class Form1Tests
         Assert.Empty(Window.Boxes)
     End Sub
 
+    ' Without bounds either root will do; a root on a bound is found too.
     <Fact>
-    Public Sub Solve_WithoutBoundsFindsARoot()
+    Public Sub Solve_FindsARoot()
         Assert.Contains(Window.Evaluate("Solve(x^2 + 1 = 26)"), {"5", "-5"})
+        Assert.Equal("-1000", Window.Evaluate("Solve(x + 1000 = 0, -1000, 0)"))
     End Sub
 
     ' J1: the items that show boxes, each answered with OK (1), in the order shown.
