@@ -70,7 +70,7 @@ struct Func : Item {
 };
 
 // A syntax rule: pattern elements, replacement text and the defaults of optional captures.
-struct El { enum { LIT, QUOTED, CAP, OPT } kind; std::string text, re; bool hasRe = false; std::vector<El> sub; };
+struct El { enum { LIT, QUOTED, CAP, OPT } kind; std::string text; std::shared_ptr<std::regex> re; std::vector<El> sub; };
 struct Rule : Item { std::vector<El> pat; std::string repl; std::map<std::string, std::string> defaults; };
 
 struct Expr;
@@ -187,8 +187,9 @@ std::vector<El> parsePattern(const std::string& s, size_t& p, Rule& r, char clos
         e.kind = El::CAP;
         size_t colon = in.find(':'), eq = in.find('=');
         if (colon != std::string::npos) {
-          std::string re = trim(in.substr(colon + 1)); e.re = re.size() > 1 && re[0] == '\'' ? re.substr(1, re.size() - 2) : re;
-          e.hasRe = true; in = in.substr(0, colon);
+          std::string re = trim(in.substr(colon + 1));
+          e.re = std::make_shared<std::regex>(re.size() > 1 && re[0] == '\'' ? re.substr(1, re.size() - 2) : re, std::regex::icase);
+          in = in.substr(0, colon);
         } else if (eq != std::string::npos) {
           r.defaults[lower(trim(in.substr(0, eq)))] = trim(in.substr(eq + 1)); in = in.substr(0, eq);
         }
@@ -224,9 +225,9 @@ bool match(const std::string& s, const std::vector<El>& els, size_t i, size_t po
   }
   if (e.kind == El::QUOTED)
     return ieq(s.substr(p, e.text.size()), e.text) && match(s, els, i + 1, p + e.text.size(), caps, end, out);
-  if (e.hasRe) {
+  if (e.re) {
     std::smatch m;
-    if (!std::regex_search(s.cbegin() + p, s.cend(), m, std::regex(e.re, std::regex::icase), std::regex_constants::match_continuous) || !m.length()) return false;
+    if (!std::regex_search(s.cbegin() + p, s.cend(), m, *e.re, std::regex_constants::match_continuous) || !m.length()) return false;
     return bind(caps, e.text, m.str()) && match(s, els, i + 1, p + m.length(), caps, end, out);
   }
   // A capture takes whole tokens with brackets balanced; the last element of a pattern takes all it can.
