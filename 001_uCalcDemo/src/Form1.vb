@@ -196,7 +196,7 @@ Public Class Form1
 
     ' Shows the error that stopped an evaluation; the evaluation then ends and EvalStr returns the message.
     Private Sub MyErrorHandler(ByVal Expr As IntPtr)
-        MsgBox("Error: " + uc.ErrorMessage(uc.ErrorNumber) + vbCrLf + "Symbol: " + uc.ErrorSymbol + vbCrLf + "Expression: " + uc.ErrorExpression, MsgBoxStyle.Exclamation, "uCalc Error")
+        MsgBox("Error: " + uc.ErrorMessage(uc.ErrorNumber) + vbCrLf + "Symbol: " + uc.ErrorSymbol + vbCrLf + "Expression: " + uc.ErrorExpression, MsgBoxStyle.Exclamation, "Error")
     End Sub
 
     ' Formats each Double result with the format chosen in cmbNumericFormat.

@@ -78,7 +78,7 @@ Public Class Form1Tests
     <InlineData("MyArea(-3,4)", "MyArea: Length and Width can't be negative", "MyArea")>
     Public Sub Mistake_ShowsTheErrorAndGivesItsMessage(ByVal Expression As String, ByVal Message As String, ByVal Symbol As String)
         Assert.Equal(Message, Window.Evaluate(Expression))
-        Assert.Equal({"uCalc Error: Error: " + Message + vbCrLf + "Symbol: " + Symbol + vbCrLf + "Expression: " + Expression}, Window.Boxes)
+        Assert.Equal({"Error: Error: " + Message + vbCrLf + "Symbol: " + Symbol + vbCrLf + "Expression: " + Expression}, Window.Boxes)
     End Sub
 
     ' J2: each kind of definition of cmbDefine (several separated by |), then an expression that uses it.
@@ -124,7 +124,7 @@ Public Class Form1Tests
     Public Sub Define_ReportsADefinitionThatCantBeRead(ByVal Definition As String, ByVal Message As String)
         Window.Define(Definition)
         Assert.Single(Window.Boxes)
-        Assert.StartsWith("uCalc Error: Error: " + Message, Window.Boxes(0))
+        Assert.StartsWith("Error: Error: " + Message, Window.Boxes(0))
     End Sub
 
     ' J3: the darkest pixel of sample columns of the plot lies on -sin(x)/2, scaled as Form1 scales it;

@@ -1,4 +1,4 @@
-// Uses the uCalc wrapper as a caller would: a variable, a parsed expression evaluated in a loop,
+// Uses the wrapper class as a caller would: a variable, a parsed expression evaluated in a loop,
 // a function that calls back into this program, and an error.
 using System;
 
