@@ -286,10 +286,10 @@ Public Class Form1
             Points.Add(-(10 ^ k))
         Next
         Points = Points.Where(Function(p) p >= a AndAlso p <= b).Distinct().OrderBy(Function(p) p).ToList()
-        For i As Integer = 1 To Points.Count - 1
-            Dim Lo As Double = Points(i - 1), Hi As Double = Points(i)
-            Dim FLo As Double = Fx(Lo), FHi As Double = Fx(Hi)
-            If FLo = 0 OrElse FHi = 0 OrElse (FLo < 0) <> (FHi < 0) Then
+        Dim Lo As Double, FLo As Double
+        For i As Integer = 0 To Points.Count - 1
+            Dim Hi As Double = Points(i), FHi As Double = Fx(Hi)
+            If i > 0 AndAlso (FLo = 0 OrElse FHi = 0 OrElse (FLo < 0) <> (FHi < 0)) Then
                 ' Halves the bracket, keeping the root or the sign change inside it.
                 For n As Integer = 1 To 200
                     If FLo = 0 Then Hi = Lo : Exit For
@@ -301,6 +301,7 @@ Public Class Form1
                 cb.ReturnDbl((Lo + Hi) / 2)
                 Exit Sub
             End If
+            Lo = Hi : FLo = FHi
         Next
         cb.ErrorRaiseMessage("Solve: no solution found between " & a & " and " & b)
     End Sub
