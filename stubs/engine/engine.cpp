@@ -82,7 +82,7 @@ struct Node {
   std::unique_ptr<Var> local;
 };
 
-struct Expr { Calc* calc; Node* root = nullptr; std::unique_ptr<Node> own; bool bad = false; std::string src, out; };
+struct Expr { Calc* calc; Node* root = nullptr; std::unique_ptr<Node> own; std::string src, out; };
 
 struct Calc {
   std::vector<Var*> vars; std::vector<Func*> funcs; std::vector<Rule*> rules;
@@ -704,19 +704,18 @@ void* Parse(void* h, const char* text, const char*) {
   Calc* c = (Calc*)h;
   Expr* e = new Expr; e->calc = c; e->src = text;
   guarded(c, text, 0, [&] { e->own = compile(c, text); e->root = e->own.get(); return 0; });
-  e->bad = !e->root;  // reported once here; evaluating it later gives 0 and reports nothing
-  return e;
+  return e;  // without a root its error was reported here; evaluating it gives 0 and reports nothing
 }
 
 double Evaluate(void* h) {
   Expr* e = (Expr*)h;
-  if (!e || e->bad) return 0;
+  if (!e || !e->root) return 0;
   return guarded(e->calc, e->src, 0.0, [&] { return num(eval(e->calc, e->root)); });
 }
 
 const char* EvaluateStr(void* h) {
   Expr* e = (Expr*)h;
-  if (!e || e->bad) return "";
+  if (!e || !e->root) return "";
   e->out = guarded(e->calc, e->src, std::string(), [&] { return str(eval(e->calc, e->root)); });
   return e->out.c_str();
 }
