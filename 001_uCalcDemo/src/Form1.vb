@@ -177,9 +177,11 @@ Public Class Form1
     End Sub
 
 
-    Private Sub chkFPU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkFPU.SelectedIndexChanged
-        ' Toggle the FPU exception mask that matches the selected item in the check list.
-        Select Case chkFPU.SelectedIndex
+    Private Sub chkFPU_ItemCheck(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles chkFPU.ItemCheck
+        ' Toggle the FPU exception mask that matches the item being checked or unchecked, unless the mask
+        ' already matches its new check, as it does for Form1_Load's checks. Item i holds flag 16 >> i.
+        If CBool(uc.FPEnvGetExceptionMask And (16 >> e.Index)) = (e.NewValue = CheckState.Checked) Then Return
+        Select Case e.Index
             ' These indices follow the item order set on chkFPU in the designer.
             Case 0
                 uc.FPEnvToggleExceptionMask(FPEnvExceptionEnum.Invalid)

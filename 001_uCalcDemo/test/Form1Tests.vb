@@ -169,17 +169,19 @@ Public Class Form1Tests
         Assert.Matches("^Elapsed Time: \d+\.\d\d seconds$", Shown(1))
     End Sub
 
-    ' J5: an unmasked exception is an error; selecting its item in chkFPU masks it, selecting it again unmasks it.
+    ' J5: an unmasked exception is an error; checking its item in chkFPU masks it, unchecking it unmasks it.
+    ' Selecting an item, as the arrow keys do, changes neither its check nor its mask.
     <Fact>
     Public Sub FpuMasks_ChooseBetweenErrorAndIeeeResult()
         Dim Cases = {({1, "1/0", "Floating point: division by zero", "Infinity"}), ({0, "Sqrt(-5)", "Floating point: invalid operation", "NaN"}), ({2, "10^400", "Floating point: overflow", "Infinity"})}
+        Window.Run(Sub() Window.Form.chkFPU.SelectedIndex = 1)
         Assert.Equal({3, 4}, Window.Run(Function() Window.Form.chkFPU.CheckedIndices.Cast(Of Integer).ToArray))
         For Each Masked As Boolean In {False, True, False}
             For Each c In Cases
                 Assert.Equal(c(If(Masked, 3, 2)), Window.Evaluate(CStr(c(1))))
             Next
             For Each c In Cases
-                Window.Run(Sub() Window.Form.chkFPU.SelectedIndex = CInt(c(0)))
+                Window.Run(Sub() Window.Form.chkFPU.SetItemChecked(CInt(c(0)), Not Masked))
             Next
         Next
     End Sub

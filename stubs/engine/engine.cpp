@@ -778,6 +778,7 @@ int ErrorRaiseMessage(void* h, const char* msg) {
 void* AddErrorHandler(void* h, Callback cb, int) { ((Calc*)h)->handlers.push_back(cb); return nullptr; }
 void* SetOutput_Overload_uCalc_Callback(void* h, Callback cb, const char* type) { if (ieq(type ? type : "", "Double")) ((Calc*)h)->output = cb; return nullptr; }
 void FPEnvToggleExceptionMask(void* h, int bit) { ((Calc*)h)->mask ^= bit; }
+int FPEnvGetExceptionMask(void* h) { return ((Calc*)h)->mask; }
 
 int ErrorNumber(void* h) { return ((Calc*)h)->err; }
 // The message of the current error for 0 or its own number, otherwise the standard text of that number.
