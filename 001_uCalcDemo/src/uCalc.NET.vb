@@ -1044,10 +1044,11 @@ End Function
 
   Public Sub Reset()
     ReleaseuCalc()
-    ' ReleaseuCalc runs before the new instance is created, and CreateuCalc passes the current
-    ' uCalcHandle to the native call, which at this point still holds the released value. Item,
-    ' ParsedExpr and DataType wrappers obtained earlier keep the IntPtr values they were given.
-    ' Nothing here updates them to the new instance.
+    ' The released handle is cleared before CreateuCalc, which passes uCalcHandle to the native
+    ' call, so that call receives a zero handle, as in New. Item, ParsedExpr and DataType wrappers
+    ' obtained earlier keep the IntPtr values they were given. Nothing here updates them to the new
+    ' instance.
+    uCalcHandle = Nothing
     uCalcHandle = CreateuCalc()
   End Sub
 

@@ -1285,6 +1285,7 @@ public class uCalc
 	public void Reset()
 	{
 		this.ReleaseuCalc();
+		this.uCalcHandle = new IntPtr(0);
 		this.uCalcHandle = this.CreateuCalc();
 	}
 	public uCalc()
