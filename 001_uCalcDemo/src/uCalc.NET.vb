@@ -605,7 +605,7 @@ Private Function FromToTransform__(ByVal TransformHandle As IntPtr, _
 End Function
 
 <DllImport(uCalcDLL, EntryPoint:="MathParser", CharSet:=CharSet.Ansi, CallingConvention:=CallingConvention.Cdecl)>
-Private Function MathParser__(ByVal TransformHandle As IntPtr, ByVal FMP As uCalcNET.uCalc) As IntPtr
+Private Function MathParser__(ByVal TransformHandle As IntPtr, ByVal FMP As IntPtr) As IntPtr
 End Function
 
 <DllImport(uCalcDLL, EntryPoint:="Reset", CharSet:=CharSet.Ansi, CallingConvention:=CallingConvention.Cdecl)>
@@ -1571,7 +1571,7 @@ Public Class uCalcTransform
   Public Function MathParser(ByVal FMP As uCalcNET.uCalc) As uCalcNET.uCalc
     Return New uCalcNET.uCalc(uCalcNET.MathParser__( _
                               TransformHandle, _
-                              FMP))
+                              FMP.uCalcHandle))
   End Function
 
   Public Sub Reset()
@@ -1597,7 +1597,7 @@ Public Class uCalcTransform
   Public Sub New(ByVal FromStr As String, _
                  Optional ByVal ToStr As String = "", _
                  Optional ByVal InputStr As String = "")
-    FromToTransform(FromStr, ToStr)
+    TransformHandle = FromToTransform(FromStr, ToStr, InputStr).TransformHandle
   End Sub
 
   ''' <summary>
