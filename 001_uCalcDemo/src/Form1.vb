@@ -1,4 +1,4 @@
-Imports uCalcNET
+Imports uCalcDemo.uCalcNET
 ''' <summary>
 ''' Demo window that registers custom uCalc functions, operators and syntax at load, then evaluates,
 ''' defines, plots, times a summation and toggles FPU exception masks.
