@@ -147,11 +147,11 @@ Public Class Form1
 
     Private Sub btnSummation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSummation.Click
 
-        Dim i As [Double]
-        Dim value As [Double]
+        Dim i As Double
+        Dim value As Double
 
-        Dim t1 As [Double] = DateAndTime.Timer
-        Dim t2 As [Double] = DateAndTime.Timer
+        Dim t1 As Double = DateAndTime.Timer
+        Dim t2 As Double
 
         Dim v As uCalc.Item = uc.DefineVariable("x")
         Dim p As uCalc.ParsedExpr = uc.Parse(txtSumExpression.Text, "")
@@ -165,7 +165,7 @@ Public Class Form1
             value += p.Evaluate
         Next
 
-        ' t2 is reused here to hold the elapsed seconds.
+        ' t2 holds the elapsed seconds.
         t2 = DateAndTime.Timer - t1
 
         txtSumResult.Text = value.ToString
