@@ -1514,12 +1514,12 @@ End Function
     ''' rather than override Object.ToString(). Calling ToString() with no argument still gives the
     ''' default Object text.
     ''' </summary>
-    Public Function ToString(ByVal ValuePtr As IntPtr) As String
+    Public Overloads Function ToString(ByVal ValuePtr As IntPtr) As String
       Return Marshal.PtrToStringAnsi( _
                                uCalcNET.ToString_Overload_DataType_ByPtr__(DataTypeHandle, ValuePtr))
     End Function
 
-    Public Function ToString(ByVal Value As String) As String
+    Public Overloads Function ToString(ByVal Value As String) As String
       Return Marshal.PtrToStringAnsi( _
                                uCalcNET.ToString_Overload_DataType_ByStr__(DataTypeHandle, Value))
     End Function
