@@ -1291,19 +1291,16 @@ public class uCalc
 	public uCalc()
 	{
 		this.uCalcHandle = new IntPtr(0);
-		this.uCalcHandle = new IntPtr(0);
 		this.uCalcHandle = this.CreateuCalc();
 	}
 
 	public uCalc(uCalc uCalcInstance)
 	{
-		this.uCalcHandle = new IntPtr(0);
 		this.uCalcHandle = uCalcInstance.uCalcHandle;
 	}
 
 	public uCalc(IntPtr InstHandle)
 	{
-		this.uCalcHandle = new IntPtr(0);
 		this.uCalcHandle = InstHandle;
 	}
 
