@@ -220,12 +220,12 @@ public class uCalc
 		public void Release()
 		{
 			this.ReleaseExpr();
-			this.ExprHandle = new IntPtr(0);
+			this.ExprHandle = IntPtr.Zero;
 		}
 
 		public ParsedExpr()
 		{
-			this.ExprHandle = new IntPtr(0);
+			this.ExprHandle = IntPtr.Zero;
 		}
 
 		public ParsedExpr(IntPtr ExpressionHandle)
@@ -521,12 +521,12 @@ public class uCalc
 		public void Release()
 		{
 			this.ReleaseItem();
-			this.ItemHandle = new IntPtr(0);
+			this.ItemHandle = IntPtr.Zero;
 		}
 
 		public Item()
 		{
-			this.ItemHandle = new IntPtr(0);
+			this.ItemHandle = IntPtr.Zero;
 		}
 
 		public Item(IntPtr PassedItemHandle)
@@ -704,7 +704,7 @@ public class uCalc
 
 		public Callback()
 		{
-			this.ExprPartHandle = new IntPtr(0);
+			this.ExprPartHandle = IntPtr.Zero;
 		}
 
 		public Callback(IntPtr ExpressionHandle)
@@ -865,7 +865,7 @@ public class uCalc
 
 		public DataType()
 		{
-			this.DataTypeHandle = new IntPtr(0);
+			this.DataTypeHandle = IntPtr.Zero;
 		}
 
 		public DataType(IntPtr PassedDataTypeHandle)
@@ -1279,18 +1279,18 @@ public class uCalc
 	public void Release()
 	{
 		this.ReleaseuCalc();
-		this.uCalcHandle = new IntPtr(0);
+		this.uCalcHandle = IntPtr.Zero;
 	}
 
 	public void Reset()
 	{
 		this.ReleaseuCalc();
-		this.uCalcHandle = new IntPtr(0);
+		this.uCalcHandle = IntPtr.Zero;
 		this.uCalcHandle = this.CreateuCalc();
 	}
 	public uCalc()
 	{
-		this.uCalcHandle = new IntPtr(0);
+		this.uCalcHandle = IntPtr.Zero;
 		this.uCalcHandle = this.CreateuCalc();
 	}
 
@@ -1306,7 +1306,7 @@ public class uCalc
 
 	public uCalc(LicenseTypeEnum LicenseType, int L1=0, int L2=0, int L3=0, int L4=0, int L5=0)
 	{
-		this.uCalcHandle = new IntPtr(0);
+		this.uCalcHandle = IntPtr.Zero;
 		this.License(LicenseType, L1, L2, L3, L4, L5);
 		this.uCalcHandle = this.CreateuCalc();
 	}
