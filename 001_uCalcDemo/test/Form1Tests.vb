@@ -11,7 +11,7 @@ Public Class Form1Tests
         Window.Boxes.Clear()
     End Sub
 
-    ' J1: the items of cmbExpression that show no message box.
+    ' The items of cmbExpression that show no message box.
     <Theory>
     <InlineData("3+4/5-8", "-4.2")>
     <InlineData(".5 + 10", "10.5")>
@@ -44,7 +44,7 @@ Public Class Form1Tests
         Assert.Equal("-1000", Window.Evaluate("Solve(x + 1000 = 0, -1000, 0)"))
     End Sub
 
-    ' J1: the items that show boxes, each answered with OK (1), in the order shown.
+    ' The items that show boxes, each answered with OK (1), in the order shown.
     <Theory>
     <InlineData("IIF(1 > 2, MyMsgBox(""Yes""), MyMsgBox(""No""))", "1", "uCalc: No")>
     <InlineData("MyIIF(1 > 2, MyMsgBox(""Yes""), MyMsgBox(""No""))", "1", "uCalc: No")>
@@ -81,7 +81,7 @@ Public Class Form1Tests
         Assert.Equal({"Error: Error: " + Message + vbCrLf + "Symbol: " + Symbol + vbCrLf + "Expression: " + Expression}, Window.Boxes)
     End Sub
 
-    ' J2: each kind of definition of cmbDefine (several separated by |), then an expression that uses it.
+    ' Each kind of definition of cmbDefine (several separated by |), then an expression that uses it.
     <Theory>
     <InlineData("Var: MyVariable = 1234.5", "MyVariable", "1234.5")>
     <InlineData("Var: MyString As String = ""Hello""", "MyString + "" there""", "Hello there")>
@@ -127,7 +127,7 @@ Public Class Form1Tests
         Assert.StartsWith("Error: Error: " + Message, Window.Boxes(0))
     End Sub
 
-    ' J3: the darkest pixel of sample columns of the plot lies on -sin(x)/2, scaled as Form1 scales it;
+    ' The darkest pixel of sample columns of the plot lies on -sin(x)/2, scaled as Form1 scales it;
     ' a mistake shows one box.
     <Fact>
     Public Sub Plot_DrawsTheExpression()
@@ -155,7 +155,7 @@ Public Class Form1Tests
         Assert.Single(Window.Boxes)
     End Sub
 
-    ' J4: the sum of the expression for x from 1 to the maximum, and the time it took.
+    ' The sum of the expression for x from 1 to the maximum, and the time it took.
     <Theory>
     <InlineData("100000", "333363332600000")>
     <InlineData("0", "0")>
@@ -169,7 +169,7 @@ Public Class Form1Tests
         Assert.Matches("^Elapsed Time: \d+\.\d\d seconds$", Shown(1))
     End Sub
 
-    ' J5: an unmasked exception is an error; checking its item in chkFPU masks it, unchecking it unmasks it.
+    ' An unmasked exception is an error; checking its item in chkFPU masks it, unchecking it unmasks it.
     ' Selecting an item, as the arrow keys do, changes neither its check nor its mask.
     <Fact>
     Public Sub FpuMasks_ChooseBetweenErrorAndIeeeResult()
@@ -186,7 +186,7 @@ Public Class Form1Tests
         Next
     End Sub
 
-    ' J6: every Double result goes through the chosen format; a String result does not.
+    ' Every Double result goes through the chosen format; a String result does not.
     <Theory>
     <InlineData("Fixed", ".5 + 10", "10.50")>
     <InlineData("Percent", ".5 + 10", "1050.00%")>

@@ -1,7 +1,7 @@
 using System;
 using Xunit;
 
-// The wrapper used as the example uses it (J7), then its error path.
+// The wrapper used as the example uses it, then its error path.
 public class WrapperTests
 {
 	uCalc uc = new uCalc();
