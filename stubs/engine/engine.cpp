@@ -554,8 +554,9 @@ Value eval(Calc* c, Node* n) {
   }
 }
 
-std::unique_ptr<Node> compile(Calc* c, const std::string& text) {
-  Parser p(c, expand(c, text));
+// Parses text with the syntax rules applied; for a function's body, owner puts its parameters in scope.
+std::unique_ptr<Node> compile(Calc* c, const std::string& text, Func* owner = nullptr) {
+  Parser p(c, expand(c, text)); p.owner = owner;
   if (p.cur().k == Tok::END) fail(c, Err_Syntax_Error, "", 0, "Empty expression");
   auto n = p.statements(); p.end(); return n;
 }
@@ -588,11 +589,7 @@ void unlink(Calc* c, Item* item) {
 void defineBody(Calc* c, Func* f, Parser& p, const char* sep) {
   p.expect(sep);
   c->funcs.push_back(f);  // registered first, so that the body may call itself
-  try {
-    Parser b(c, expand(c, p.rest())); b.owner = f;
-    if (b.cur().k == Tok::END) fail(c, Err_Syntax_Error, "", b.src.size(), "Empty expression");
-    f->body = b.statements(); b.end();
-  } catch (...) { unlink(c, f); throw; }
+  try { f->body = compile(c, p.rest(), f); } catch (...) { unlink(c, f); throw; }
 }
 
 Func* defineFunc(Calc* c, const std::string& text, Callback cb, Builtin id = B_NONE) {
